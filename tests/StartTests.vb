@@ -1,0 +1,42 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
+' Jobs 1 and 2: how the program starts.
+Public Class StartTests
+    <Fact>
+    Public Sub ManualModeShowsTheBeginButtonAndStartsNothing()
+        Dim folder As String = NewFolder("[Ajuste BD]" & vbLf & "Timer=0" & vbLf)
+        Environment.CurrentDirectory = folder
+        Using form As New AjustaBD.Frm_Ajusta_BD()
+            form.Show()
+            Dim limit As DateTime = DateTime.Now.AddSeconds(3)
+            While DateTime.Now < limit
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            End While
+            Dim button As Control = form.Controls.Find("btnBegin", True)(0)
+            Dim timer As Timer = CType(form.GetType().GetProperty("Timer1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form), Timer)
+            Assert.True(button.Visible)
+            Assert.Equal("Começar", button.Text)
+            Assert.False(timer.Enabled)
+            Assert.False(File.Exists(InFolder(folder, "C:\Ms\Sellerionet\Comando.txt")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASecondCopyIsRefusedAndEnds()
+        Dim folder As String = NewFolder("[Ajuste BD]" & vbLf & "Timer=0" & vbLf)
+        Using first As Process = StartProgram(folder)
+            Try
+                Assert.NotEqual("", WaitWindow("Ajuste de banco", 30))
+                Using second As Process = StartProgram(folder)
+                    Assert.True(Answer("SelleRioNet", "Return", 30))
+                    Assert.True(second.WaitForExit(15000))
+                End Using
+                Assert.False(first.HasExited)
+            Finally
+                If Not first.HasExited Then first.Kill()
+            End Try
+        End Using
+    End Sub
+End Class
