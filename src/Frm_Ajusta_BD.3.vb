@@ -83,7 +83,7 @@ Partial Public Class Frm_Ajusta_BD
             gbxStatus.Text = "Desconectando base original..."
             frmEvent()
             'tirando o link do banco--------------------------------------------------------------------------------------------------------------------------------------
-            baseDetach("MISTERCHEFNET ORIGINAL")
+            baseDetach("SELLERIONET ORIGINAL")
             pbStatus.Position = 100
             frmEvent()
             pbStatus.Position = 0
@@ -91,7 +91,7 @@ Partial Public Class Frm_Ajusta_BD
             gbxStatus.Text = "Anexando base original..."
             frmEvent()
             'anexando o original do CD--------------------------------------------------------------------------------------------------------------------------------------------
-            baseAtach("EXEC sp_attach_db 'MISTERCHEFNET ORIGINAL','C:\Ms\MisterChefNet\Dados\Original\MISTERCHEFNET.MDF','C:\Ms\MisterChefNet\Dados\Original\MISTERCHEFNET_log.LDF'")
+            baseAtach("EXEC sp_attach_db 'SELLERIONET ORIGINAL','C:\Ms\SelleRioNet\Dados\Original\SELLERIONET.MDF','C:\Ms\SelleRioNet\Dados\Original\SELLERIONET_log.LDF'")
             pbStatus.Position = 100
             frmEvent()
 
@@ -132,7 +132,7 @@ Partial Public Class Frm_Ajusta_BD
                 If Not (tablesCompare()) Then
                     ' End terminates the whole application at once. The reference database is
                     ' detached first so it is not left attached for the next run.
-                    baseDetach("MISTERCHEFNET ORIGINAL")
+                    baseDetach("SELLERIONET ORIGINAL")
                     End
                 Else
                     pbStatus.Position = 0
@@ -140,7 +140,7 @@ Partial Public Class Frm_Ajusta_BD
                 End If
                 'Comparando campos (tipos, tamanhos, etc...)
                 If Not (fieldsCompare()) Then
-                    baseDetach("MISTERCHEFNET ORIGINAL")
+                    baseDetach("SELLERIONET ORIGINAL")
                     End
                 Else
                     pbStatus.Position = 0
@@ -153,7 +153,7 @@ Partial Public Class Frm_Ajusta_BD
                 End If
                 'Corrige Campos
                 If Not (fieldsCorrige(BDOriginal)) Then
-                    baseDetach("MISTERCHEFNET ORIGINAL")
+                    baseDetach("SELLERIONET ORIGINAL")
                     End
                 Else
                     pbStatus.Position = 0
@@ -167,7 +167,7 @@ Partial Public Class Frm_Ajusta_BD
 
                 'corrigindo storedprocedures
                 If Not (ajustaStoreds()) Then
-                    baseDetach("MISTERCHEFNET ORIGINAL")
+                    baseDetach("SELLERIONET ORIGINAL")
                     End
                 Else
                     pbStatus.Position = 0
@@ -186,7 +186,7 @@ Partial Public Class Frm_Ajusta_BD
 
                 'dados de servidor dedicado
                 If ComCls.ReadConfig("Rede", "Dedicado", "0", ComCls.arqConfig) = "0" Or LCase(sourceConfig) = LCase(sourceConfigS) Or BDOriginal = True Then
-                    baseDetach("MISTERCHEFNET ORIGINAL")
+                    baseDetach("SELLERIONET ORIGINAL")
                     Exit Do
                 Else
                     'Set parameters for the next database
@@ -195,7 +195,7 @@ Partial Public Class Frm_Ajusta_BD
                     Text = "Ajuste de banco de dados Mister Chef.net (Dedicado)"
                     inicioConexao(lcConexao, True)
                     ' TablesOriginal reads the reference tables through the four-part name
-                    ' [sourceConfig].[MISTERCHEFNET ORIGINAL]. On the dedicated pass, the main
+                    ' [sourceConfig].[SELLERIONET ORIGINAL]. On the dedicated pass, the main
                     ' server must therefore be reachable by that name from the dedicated server.
                     linkedServer(sourceConfig, lcConexao)
                     ' TablesOriginal and ajusteConfigs write into the database named by
@@ -212,8 +212,8 @@ Partial Public Class Frm_Ajusta_BD
 
             'final para cidades dedicadas
             If IO.File.Exists("C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET.MDF") Then
-                FileCopy("c:\ms\misterchefnet\dados\original\MisterChefnet.mdf", "C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET.MDF")
-                FileCopy("c:\ms\misterchefnet\dados\original\MISTERCHEFNET_log.LDF", "C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET_log.LDF")
+                FileCopy("C:\Ms\SelleRioNet\Dados\Original\SELLERIONET.MDF", "C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET.MDF")
+                FileCopy("C:\Ms\SelleRioNet\Dados\Original\SELLERIONET_log.LDF", "C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET_log.LDF")
             End If
 
 
@@ -433,35 +433,35 @@ Partial Public Class Frm_Ajusta_BD
             ' The DELETE runs on lcConexao while the INSERT names database bd, so both must refer
             ' to the same database.
             sql = "INSERT INTO [" & bd & "].dbo.[Funcionarios Cadastro Telas] (" & campos & _
-                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[MISTERCHEFNET ORIGINAL].dbo.[Funcionarios Cadastro Telas]"
+                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[SELLERIONET ORIGINAL].dbo.[Funcionarios Cadastro Telas]"
             If Not (executeQuery(sql, False)) Then TablesOriginal = False : Exit Function
 
             'funcoesADM
             If Not (executeQuery("DELETE FROM [Tef Funções ADM]", False)) Then TablesOriginal = False : Exit Function
             campos = ComCls.PreparaCamposInsert(lcConexao, "Tef Funções ADM")
             sql = "INSERT INTO [" & bd & "].dbo.[Tef Funções ADM] (" & campos & _
-                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[MISTERCHEFNET ORIGINAL].dbo.[Tef Funções ADM]"
+                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[SELLERIONET ORIGINAL].dbo.[Tef Funções ADM]"
             If Not (executeQuery(sql, False)) Then TablesOriginal = False : Exit Function
 
             'tef ADM
             If Not (executeQuery("DELETE FROM [TEFADM]", False)) Then TablesOriginal = False : Exit Function
             campos = ComCls.PreparaCamposInsert(lcConexao, "TEFADM")
             sql = "INSERT INTO [" & bd & "].dbo.[TEFADM] (" & campos & _
-                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[MISTERCHEFNET ORIGINAL].dbo.[TEFADM]"
+                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[SELLERIONET ORIGINAL].dbo.[TEFADM]"
             If Not (executeQuery(sql, False)) Then TablesOriginal = False : Exit Function
 
             'sep 2008  IBGE ibge
             If Not (executeQuery("DELETE FROM [IBGE Municipio]", False)) Then TablesOriginal = False : Exit Function
             campos = ComCls.PreparaCamposInsert(lcConexao, "IBGE Municipio")
             sql = "INSERT INTO [" & bd & "].dbo.[IBGE Municipio] (" & campos & _
-                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[MISTERCHEFNET ORIGINAL].dbo.[IBGE Municipio]"
+                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[SELLERIONET ORIGINAL].dbo.[IBGE Municipio]"
             If Not (executeQuery(sql, False)) Then TablesOriginal = False : Exit Function
 
             'sep 2008  IBGE ibge
             If Not (executeQuery("DELETE FROM [IBGE UF]", False)) Then TablesOriginal = False : Exit Function
             campos = ComCls.PreparaCamposInsert(lcConexao, "IBGE UF")
             sql = "INSERT INTO [" & bd & "].dbo.[IBGE UF] (" & campos & _
-                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[MISTERCHEFNET ORIGINAL].dbo.[IBGE UF]"
+                    ") SELECT " & campos & " FROM [" & sourceConfig & "].[SELLERIONET ORIGINAL].dbo.[IBGE UF]"
             If Not (executeQuery(sql, False)) Then TablesOriginal = False : Exit Function
 
 
@@ -485,7 +485,7 @@ Partial Public Class Frm_Ajusta_BD
             ' The three-part name has no server part, so the reference database must be attached
             ' on the same server as lcConexao.
             sql = "INSERT INTO [" & bd & "].dbo.[ImpressorasCodigos] (" & campos & _
-                    ") SELECT " & campos & " FROM [MISTERCHEFNET ORIGINAL].dbo.[ImpressorasCodigos]"
+                    ") SELECT " & campos & " FROM [SELLERIONET ORIGINAL].dbo.[ImpressorasCodigos]"
             If Not (executeQuery(sql, False)) Then ajustaImpressora = False : Exit Function
 
             ajustaImpressora = True
