@@ -4,7 +4,7 @@
 ' the databases and files are then read back.
 Public Class EndToEndTests
     Private Const Store As String = "[Rede Local]" & vbLf & "Banco=LOJA" & vbLf & "Usuario=sa" & vbLf & "Senha=sa" & vbLf &
-        "[Ajuste BD]" & vbLf & "Timer=1" & vbLf & "[Dados do Cliente]" & vbLf & "Loja=1" & vbLf & "[Cadastros]" & vbLf & "Produtos=0" & vbLf
+        "[Dados do Cliente]" & vbLf & "Loja=1" & vbLf & "[Cadastros]" & vbLf & "Produtos=0" & vbLf & "[Ajuste BD]" & vbLf & "Timer=1" & vbLf
     Private ReadOnly Loja As String = Connection("LOJA")
     Private ReadOnly Original As String = Connection("SELLERIONET ORIGINAL")
 
@@ -48,7 +48,8 @@ Public Class EndToEndTests
                 Execute(Connection("master"), "EXEC sp_attach_db 'ANTES', 'C:\Ms\SelleRioNet\Backup\AjusteBD.bak', 'C:\Ms\SelleRioNet\Dados\SELLERIONET_log.LDF'")
                 Assert.False(HasTable(Connection("ANTES"), "Cartoes Presente"))
                 Assert.True(HasTable(Connection("ANTES"), "Hardlocks"))
-                ' 5: the reference keeps its kept tables' rows and loses the others'; Hardlocks is gone.
+                Execute(Connection("master"), "EXEC sp_attach_db 'SELLERIONET ORIGINAL', 'C:\Ms\SelleRioNet\Dados\Original\SELLERIONET.MDF', 'C:\Ms\SelleRioNet\Dados\Original\SELLERIONET_log.LDF'")
+                ' 5 (the program detached the reference when it ended): the reference keeps its kept tables' rows and loses the others'; Hardlocks is gone.
                 Assert.Equal(1, Count(Original, "Configurações Geral"))
                 Assert.Equal(2, Count(Original, "IBGE UF"))
                 Assert.Equal(1, Count(Original, "CFOP"))
@@ -58,9 +59,9 @@ Public Class EndToEndTests
                 Assert.False(HasTable(Loja, "Hardlocks"))
                 ' 6: the reference-only table, its identity key re-made as the last column.
                 Assert.True(HasTable(Loja, "Cartoes Presente"))
-                Assert.Equal(1, Scalar(Loja, "SELECT COLUMNPROPERTY(object_id('Cartoes Presente'), 'Código', 'IsIdentity')"))
+                Assert.Equal(1, CInt(Scalar(Loja, "SELECT COLUMNPROPERTY(object_id('Cartoes Presente'), 'Código', 'IsIdentity')")))
                 Assert.Equal("bigint", Column(Loja, "Cartoes Presente", "Código")("DATA_TYPE"))
-                Assert.Equal("Código", Scalar(Loja, "SELECT B.COLUMN_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS A, INFORMATION_SCHEMA.CONSTRAINT_COLUMN_USAGE B WHERE CONSTRAINT_TYPE = 'PRIMARY KEY' AND A.CONSTRAINT_NAME = B.CONSTRAINT_NAME AND A.TABLE_NAME = 'Cartoes Presente'"))
+                Assert.Equal("Código", CStr(Scalar(Loja, "SELECT B.COLUMN_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS A, INFORMATION_SCHEMA.CONSTRAINT_COLUMN_USAGE B WHERE CONSTRAINT_TYPE = 'PRIMARY KEY' AND A.CONSTRAINT_NAME = B.CONSTRAINT_NAME AND A.TABLE_NAME = 'Cartoes Presente'")))
                 Assert.Equal({"nvarchar", 60, "NO", "('')"}, Column(Loja, "Cartoes Presente", "Nome").ItemArray)
                 Assert.Equal("((0))", Column(Loja, "Cartoes Presente", "Valor")("COLUMN_DEFAULT"))
                 ' 7: the reference-only column.
@@ -69,28 +70,28 @@ Public Class EndToEndTests
                 Assert.Equal({"Rio de Janeiro", "São Paulo"}, Query(Loja, "SELECT [Nome UF] FROM [IBGE UF] ORDER BY [Codigo IBGE]").Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
                 ' 9: corrections.
                 Assert.Equal({"SANGRIA DINHEIRO", 50D, 50D}, Query(Loja, "SELECT * FROM [Caixa]").Rows(0).ItemArray)
-                Assert.Equal(250D, Scalar(Loja, "SELECT [Valor Total] FROM [Recebimentos] WHERE [Tipo Pagamento] = 'DINHEIRO'"))
-                Assert.Equal(50D, Scalar(Loja, "SELECT [Valor Líquido] FROM [Recebimentos] WHERE [Tipo Pagamento] = 'SANGRIA DINHEIRO'"))
-                Assert.Equal(1, Scalar(Loja, "SELECT COUNT(*) FROM [Recebimentos] WHERE [Tipo Pagamento] = 'ASSINADA'"))
-                Assert.Equal("ASSINADA", Scalar(Loja, "SELECT [Tipo Pagamento] FROM [Conciliação de Caixa]"))
+                Assert.Equal(250D, CDec(Scalar(Loja, "SELECT [Valor Total] FROM [Recebimentos] WHERE [Tipo Pagamento] = 'DINHEIRO'")))
+                Assert.Equal(50D, CDec(Scalar(Loja, "SELECT [Valor Líquido] FROM [Recebimentos] WHERE [Tipo Pagamento] = 'SANGRIA DINHEIRO'")))
+                Assert.Equal(1, CInt(Scalar(Loja, "SELECT COUNT(*) FROM [Recebimentos] WHERE [Tipo Pagamento] = 'ASSINADA'")))
+                Assert.Equal("ASSINADA", CStr(Scalar(Loja, "SELECT [Tipo Pagamento] FROM [Conciliação de Caixa]")))
                 Assert.Equal("money", Column(Loja, "Cotação de Preços", "Preço Fornecedor4")("DATA_TYPE"))
-                Assert.Equal(12.5D, Scalar(Loja, "SELECT [Preço Fornecedor4] FROM [Cotação de Preços] WHERE [Controle] = 1"))
+                Assert.Equal(12.5D, CDec(Scalar(Loja, "SELECT [Preço Fornecedor4] FROM [Cotação de Preços] WHERE [Controle] = 1")))
                 Assert.NotNull(Column(Loja, "Produto", "Nº NFD"))
                 Assert.NotNull(Column(Original, "Produto", "Nº NFD"))
                 Assert.Equal(500, Column(Loja, "CFOP", "Nome CFOP")("CHARACTER_MAXIMUM_LENGTH"))
                 Assert.True(Directory.Exists(InFolder(folder, "C:\Ms\SelleRioNet\Dados\Clientes\Historico")))
                 ' 11: defaults, touch order after the subgroup's highest, Yes to the price lock, config fields, seeded table.
                 Assert.Equal({13, 14}, Query(Loja, "SELECT [Ordem Touch] FROM [Estoque] WHERE [Código Produto] IN (3, 2) ORDER BY [Código Produto] DESC").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))).ToArray())
-                Assert.Equal(2, Scalar(Loja, "SELECT COUNT(*) FROM [Estoque] WHERE [Bloquear Preço] = 1"))
-                Assert.Equal("T", Scalar(Loja, "SELECT MIN([IAT]) FROM [Estoque]"))
-                Assert.Equal(True, Scalar(Loja, "SELECT [Bloqueia Produto] FROM [Configurações Controles]"))
+                Assert.Equal(2, CInt(Scalar(Loja, "SELECT COUNT(*) FROM [Estoque] WHERE [Bloquear Preço] = 1")))
+                Assert.Equal("T", CStr(Scalar(Loja, "SELECT MIN([IAT]) FROM [Estoque]")))
+                Assert.Equal(True, CBool(Scalar(Loja, "SELECT [Bloqueia Produto] FROM [Configurações Controles]")))
                 Assert.Equal(2, Count(Loja, "Tabelas Copiar Local"))
                 ' 12: the reference's procedure, aimed at the production database.
                 Assert.Contains("[LOJA].dbo.[Produto]", ProcedureText(Loja, "Vendas_Loja"))
                 Assert.False(File.Exists(InFolder(folder, "C:\Ms\SelleRioNet\novainstalacao.txt")))
                 ' 13: an empty configuration table is seeded, a filled one kept.
-                Assert.Equal("Loja Modelo", Scalar(Loja, "SELECT [Nome Loja] FROM [Configurações Geral]"))
-                Assert.Equal(5, Scalar(Loja, "SELECT [Mesas] FROM [Configurações Balcão]"))
+                Assert.Equal("Loja Modelo", CStr(Scalar(Loja, "SELECT [Nome Loja] FROM [Configurações Geral]")))
+                Assert.Equal(5, CInt(Scalar(Loja, "SELECT [Mesas] FROM [Configurações Balcão]")))
                 ' 14: the thirteen printer models in both databases, with their photos.
                 Assert.Equal(13, Count(Loja, "ImpressorasCodigos"))
                 Assert.Equal(13, Count(Original, "ImpressorasCodigos"))
@@ -116,7 +117,7 @@ Public Class EndToEndTests
                 Assert.Equal(2, Count(Loja, "Tabelas Copiar Local"))
                 ' 11: No to the price question leaves prices free.
                 Assert.Equal(1, boxes("SelleRioNet"))
-                Assert.Equal(False, Scalar(Loja, "SELECT [Bloquear Preço] FROM [Estoque]"))
+                Assert.Equal(False, CBool(Scalar(Loja, "SELECT [Bloquear Preço] FROM [Estoque]")))
             Finally
                 server.Kill()
             End Try

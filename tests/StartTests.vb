@@ -24,6 +24,13 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub AutomaticModeOpensTheServerPortInTheFirewall()
+        Assert.True(AjustaBD.Modulo.allowPort("MISTERCHEFSQL1", "1433"))
+        Dim port As HNetCfg.FwOpenPort = HNetCfg.FwProfile.OpenPorts.Last()
+        Assert.Equal({"MISTERCHEFSQL1", "1433", "True"}, {port.Name, CStr(port.Port), CStr(port.Enabled)})
+    End Sub
+
+    <Fact>
     Public Sub ASecondCopyIsRefusedAndEnds()
         Dim folder As String = NewFolder("[Ajuste BD]" & vbLf & "Timer=0" & vbLf)
         Using first As Process = StartProgram(folder)
