@@ -101,6 +101,7 @@ Public Class EndToEndTests
                 Assert.Contains("Invalid column name 'Gravar em Moviment'.", File.ReadAllText(InFolder(folder, "C:\Ms\Sellerionet\errobdnet.txt")))
             Finally
                 server.Kill()
+                server.WaitForExit()
             End Try
         End Using
     End Sub
@@ -120,6 +121,7 @@ Public Class EndToEndTests
                 Assert.Equal(False, CBool(Scalar(Loja, "SELECT [Bloquear Preço] FROM [Estoque]")))
             Finally
                 server.Kill()
+                server.WaitForExit()
             End Try
         End Using
     End Sub
@@ -136,6 +138,7 @@ Public Class EndToEndTests
                 Assert.False(HasTable(Loja, "Cartoes Presente"))
             Finally
                 server.Kill()
+                server.WaitForExit()
             End Try
         End Using
     End Sub
@@ -147,6 +150,8 @@ Public Class EndToEndTests
             Try
                 PrepareStore(folder, True)
                 MakeDatabase("LOJADED", "DEDICADO.MDF", "DEDICADO_log.LDF", "127.0.0.2", "common.sql", "production.sql")
+                ' The dedicated pass repeats jobs 6 to 14, not the Hardlocks drop of job 5.
+                Execute(Connection("LOJADED", "127.0.0.2"), "DROP TABLE [Hardlocks]")
                 Execute(Connection("master"), "EXEC sp_addlinkedserver '127.0.0.2'")
                 Dim boxes As Dictionary(Of String, Integer) = RunProgram(folder, "Return", 900)
                 Dim dedicado As String = Connection("LOJADED", "127.0.0.2")
@@ -166,6 +171,7 @@ Public Class EndToEndTests
                 Assert.DoesNotContain("segredo", log)
             Finally
                 server.Kill()
+                server.WaitForExit()
             End Try
         End Using
     End Sub
