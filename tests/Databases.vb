@@ -28,6 +28,24 @@ Public Module Databases
         Return server
     End Function
 
+    ''' <summary>A working folder with its config file and the stand-in running there until disposed.</summary>
+    Public Class StoreRun
+        Implements IDisposable
+        Public ReadOnly Folder As String
+        Private ReadOnly server As Process
+
+        Public Sub New(ByVal config As String, ParamArray servers As String())
+            Folder = NewFolder(config)
+            server = StartServer(Folder, servers)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            server.Kill()
+            server.WaitForExit()
+            server.Dispose()
+        End Sub
+    End Class
+
     Public Function Connection(ByVal database As String, Optional ByVal server As String = "(local)") As String
         Return "data source=" & server & ";Database=" & database & ";UID=sa;pwd=sa;Pooling=false"
     End Function

@@ -27,9 +27,10 @@ Public Module Harness
     End Function
 
     Public Function Run(ByVal file As String, ByVal arguments As String) As String
-        Dim info As New ProcessStartInfo(file, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim info As New ProcessStartInfo(file, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Using p As Process = Process.Start(info)
             Dim output As String = p.StandardOutput.ReadToEnd()
+            p.StandardError.ReadToEnd()
             p.WaitForExit()
             Return output
         End Using
