@@ -36,8 +36,12 @@ Public Class EndToEndTests
             Directory.CreateDirectory("/Ms/SelleRioNet")
             File.WriteAllText("/Ms/SelleRioNet/ConfigDataWindowsBDNet.exe", marker)
             Run("chmod", "+x /Ms/SelleRioNet/ConfigDataWindowsBDNet.exe")
+            Dim zerado As String = InFolder(folder, "C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET.MDF")
+            File.WriteAllText(zerado, "")
             Dim boxes As Dictionary(Of String, Integer) = RunProgram(folder, "Return", 600)
             File.Delete("/Ms/SelleRioNet/ConfigDataWindowsBDNet.exe")
+            ' 16: the cleaned reference went to the SQL Zerado folder.
+            Assert.Equal(File.ReadAllBytes(InFolder(folder, "C:\Ms\SelleRioNet\Dados\Original\SELLERIONET.MDF")), File.ReadAllBytes(zerado))
 
             ' 1, 11 and 16: automatic mode ran the date setting first, asked the price question once, ended.
             Assert.Equal("before", File.ReadAllText(InFolder(folder, "ConfigData.txt")).Trim())

@@ -24,7 +24,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub AutomaticModeOpensTheServerPortInTheFirewall()
+    Public Sub AllowPortOpensTheServerPortInTheFirewall()
         Assert.True(AjustaBD.Modulo.allowPort("MISTERCHEFSQL1", "1433"))
         Dim port As HNetCfg.FwOpenPort = HNetCfg.FwProfile.OpenPorts.Last()
         Assert.Equal({"MISTERCHEFSQL1", "1433", "True"}, {port.Name, CStr(port.Port), CStr(port.Enabled)})
