@@ -36,24 +36,28 @@ Public Module Harness
         End Using
     End Function
 
-    ''' <summary>Waits up to the given seconds for a window whose title holds the text.</summary>
-    Public Function WaitWindow(ByVal title As String, ByVal seconds As Integer) As String
+    ''' <summary>Waits up to the given seconds for a window whose title holds the text, other than
+    ''' the windows listed in stale.</summary>
+    Public Function WaitWindow(ByVal title As String, ByVal seconds As Integer, Optional ByVal stale As String = "") As String
         Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
         Do
-            Dim found As String = Run("xdotool", "search --name """ & title & """").Trim()
-            If found <> "" Then Return found.Split(ControlChars.Lf)(0)
+            For Each found As String In Run("xdotool", "search --name """ & title & """").Split(ControlChars.Lf)
+                If found.Trim() <> "" AndAlso Not stale.Split(ControlChars.Lf).Contains(found.Trim()) Then Return found.Trim()
+            Next
             Threading.Thread.Sleep(250)
         Loop While DateTime.Now < limit
         Return ""
     End Function
 
-    ''' <summary>Presses a key in the window whose title holds the text.</summary>
+    ''' <summary>Presses a key in the window whose title holds the text, again while it stays open.</summary>
     Public Function Answer(ByVal title As String, ByVal key As String, ByVal seconds As Integer) As Boolean
         Dim window As String = WaitWindow(title, seconds)
-        If window = "" Then Return False
-        Threading.Thread.Sleep(500)
-        Run("xdotool", "key --window " & window & " " & key)
-        Return True
+        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
+        While window <> "" AndAlso Run("xdotool", "search --name """ & title & """").Split(ControlChars.Lf).Contains(window) AndAlso DateTime.Now < limit
+            Threading.Thread.Sleep(500)
+            Run("xdotool", "key --window " & window & " " & key)
+        End While
+        Return window <> ""
     End Function
 
     Public Function InFolder(ByVal folder As String, ByVal name As String) As String

@@ -33,9 +33,11 @@ Public Class StartTests
     <Fact>
     Public Sub ASecondCopyIsRefusedAndEnds()
         Dim folder As String = NewFolder("[Ajuste BD]" & vbLf & "Timer=0" & vbLf)
+        ' An earlier test's form may still be listed: only this copy's own window shows that it holds the lock.
+        Dim stale As String = Run("xdotool", "search --name ""Ajuste de banco""")
         Using first As Process = StartProgram(folder)
             Try
-                Assert.NotEqual("", WaitWindow("Ajuste de banco", 30))
+                Assert.NotEqual("", WaitWindow("Ajuste de banco", 30, stale))
                 Using second As Process = StartProgram(folder)
                     Assert.True(Answer("SelleRioNet", "Return", 30))
                     Assert.True(second.WaitForExit(15000))
