@@ -103,15 +103,17 @@ Public Module Databases
     ''' gives the count of boxes by title (SelleRioNet: questions, bd.net: stops, AjustaBD: errors).</summary>
     Public Function RunProgram(ByVal folder As String, ByVal boxKey As String, ByVal seconds As Integer) As Dictionary(Of String, Integer)
         Dim boxes As New Dictionary(Of String, Integer) From {{"SelleRioNet", 0}, {"bd.net", 0}, {"AjustaBD", 0}}
+        Dim seen As New HashSet(Of String)
         Using program As Process = StartProgram(folder)
             Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
             While Not program.WaitForExit(500)
                 For Each title As String In {"SelleRioNet", "bd.net", "AjustaBD"}
-                    Dim window As String = Run("xdotool", "search --name """ & title & """").Trim()
+                    Dim window As String = Run("xdotool", "search --name """ & title & """").Trim().Split(ControlChars.Lf)(0)
                     If window <> "" Then
                         Threading.Thread.Sleep(300)
-                        Run("xdotool", "key --window " & window.Split(ControlChars.Lf)(0) & " " & boxKey)
-                        boxes(title) += 1
+                        Run("xdotool", "key --window " & window & " " & boxKey)
+                        ' A box that stays open after a lost key press is pressed again, not counted again.
+                        If seen.Add(window) Then boxes(title) += 1
                     End If
                 Next
                 If DateTime.Now > limit Then
