@@ -49,17 +49,6 @@ Public Module Harness
         Return ""
     End Function
 
-    ''' <summary>Presses a key in the window whose title holds the text, again while it stays open.</summary>
-    Public Function Answer(ByVal title As String, ByVal key As String, ByVal seconds As Integer) As Boolean
-        Dim window As String = WaitWindow(title, seconds)
-        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
-        While window <> "" AndAlso Run("xdotool", "search --name """ & title & """").Split(ControlChars.Lf).Contains(window) AndAlso DateTime.Now < limit
-            Threading.Thread.Sleep(500)
-            Run("xdotool", "key --window " & window & " " & key)
-        End While
-        Return window <> ""
-    End Function
-
     Public Function InFolder(ByVal folder As String, ByVal name As String) As String
         Return Path.Combine(folder, name)
     End Function

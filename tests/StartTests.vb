@@ -38,10 +38,8 @@ Public Class StartTests
         Using first As Process = StartProgram(folder)
             Try
                 Assert.NotEqual("", WaitWindow("Ajuste de banco", 30, stale))
-                Using second As Process = StartProgram(folder)
-                    Assert.True(Answer("SelleRioNet", "Return", 30))
-                    Assert.True(second.WaitForExit(15000))
-                End Using
+                ' The second copy's box is answered and it ends by itself.
+                Assert.Equal(1, RunProgram(folder, "Return", 30)("SelleRioNet"))
                 Assert.False(first.HasExited)
             Finally
                 If Not first.HasExited Then first.Kill()
