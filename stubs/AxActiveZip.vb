@@ -17,6 +17,11 @@ Namespace AxACTIVEZIPLib
         Public Property PreservePaths As Boolean = True
         Public Property BasePath As String = ""
 
+        ''' <summary>ActiveZip shows nothing on a running form.</summary>
+        Public Sub New()
+            Visible = False
+        End Sub
+
         Public Sub CreateZip(ByVal zipPath As String, ByVal comment As String)
             zip = New ZipOutputStream(System.IO.File.Create(zipPath))
             If Password <> "" Then zip.Password = Password
@@ -24,7 +29,8 @@ Namespace AxACTIVEZIPLib
         End Sub
 
         Public Sub AddFile(ByVal filePath As String, ByVal pathInZip As String)
-            Dim name As String = Path.GetFileName(filePath)
+            ' The program passes Windows paths: the name alone is the part after the last "\" or "/".
+            Dim name As String = filePath.Substring(filePath.LastIndexOfAny({"\"c, "/"c}) + 1)
             If PreservePaths Then
                 name = filePath
                 If BasePath <> "" AndAlso filePath.StartsWith(BasePath, StringComparison.OrdinalIgnoreCase) Then name = filePath.Substring(BasePath.Length)

@@ -38,6 +38,13 @@ Public Class EndToEndTests
             Run("chmod", "+x /Ms/SelleRioNet/ConfigDataWindowsBDNet.exe")
             Dim zerado As String = InFolder(folder, "C:\Ms\ProjetosNet\MisterChefNet\SQL Zerado\MISTERCHEFNET.MDF")
             File.WriteAllText(zerado, "")
+            ' 10: the program lists the folder of that whole name and opens the flat names beside it; LJ0703 has no flat report.
+            Dim reports As String = InFolder(folder, "C:\Ms\SelleRioNet\Dados\Fechamentos\Impressos\")
+            Directory.CreateDirectory(reports)
+            For Each report As String In {"LJ0701", "LJ0702", "LJ0703"}
+                File.WriteAllText(reports & "/" & report & ".txt", "")
+                If report <> "LJ0703" Then File.WriteAllText(reports & report & ".txt", "fechamento " & report)
+            Next
             Dim boxes As Dictionary(Of String, Integer) = RunProgram(folder, "Return", 600)
             File.Delete("/Ms/SelleRioNet/ConfigDataWindowsBDNet.exe")
             ' 16: the cleaned reference went to the SQL Zerado folder.
@@ -99,6 +106,18 @@ Public Class EndToEndTests
             Assert.Equal(13, Count(Loja, "ImpressorasCodigos"))
             Assert.Equal(13, Count(Original, "ImpressorasCodigos"))
             Assert.Equal(File.ReadAllBytes(InFolder(folder, ImagesFolder & "EpsonTM200.jpg")), Scalar(Loja, "SELECT [Foto] FROM [ImpressorasCodigos] WHERE [Modelo Impressora] = 'EPSON TM200'"))
+            ' 10: each report zipped under its name alone, opening with the password only, and deleted; no report, no zip.
+            For Each report As String In {"LJ0701", "LJ0702"}
+                Using zip As New ZipFile(reports & report & ".zip")
+                    Assert.Equal(1L, zip.Count)
+                    Assert.Equal(report & ".txt", zip(0).Name)
+                    Assert.ThrowsAny(Of Exception)(Function() New StreamReader(zip.GetInputStream(zip(0))).ReadToEnd())
+                    zip.Password = AjustaBD.Modulo.zipConfig
+                    Assert.Equal("fechamento " & report, New StreamReader(zip.GetInputStream(zip(0))).ReadToEnd())
+                End Using
+                Assert.False(File.Exists(reports & report & ".txt"))
+            Next
+            Assert.False(File.Exists(reports & "LJ0703.zip"))
             ' 17: the logs.
             Assert.Contains("DELETE FROM [IBGE UF]", File.ReadAllText(InFolder(folder, "C:\Ms\Sellerionet\Comando.txt")))
             Assert.Contains("Invalid column name 'Gravar em Moviment'.", File.ReadAllText(InFolder(folder, "C:\Ms\Sellerionet\errobdnet.txt")))
