@@ -5,8 +5,6 @@
 Namespace DevExpress.Utils
     Public Enum DefaultBoolean
         [True]
-        [False]
-        [Default]
     End Enum
 
     Public Class AppearanceOptions
@@ -37,11 +35,7 @@ End Namespace
 
 Namespace DevExpress.LookAndFeel
     Public Enum LookAndFeelStyle
-        Flat
         UltraFlat
-        Style3D
-        Office2003
-        Skin
     End Enum
 
     Public Class UserLookAndFeel
@@ -54,23 +48,14 @@ End Namespace
 Namespace DevExpress.XtraEditors.Controls
     Public Enum ButtonPredefines
         Combo
-        Ellipsis
-        Glyph
     End Enum
 
     Public Enum BorderStyles
-        [Default]
-        NoBorder
-        Simple
-        Flat
         HotFlat
-        UltraFlat
-        Style3D
     End Enum
 
     Public Enum ProgressViewStyle
         Broken
-        Solid
     End Enum
 
     Public Class EditorButton
@@ -188,8 +173,6 @@ End Namespace
 Namespace DevExpress.XtraGrid.Views.Grid
     Public Enum GroupFooterShowMode
         Hidden
-        VisibleIfExpanded
-        VisibleAlways
     End Enum
 
     ''' <summary>The appearances the designer sets, one object each.</summary>

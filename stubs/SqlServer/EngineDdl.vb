@@ -344,21 +344,8 @@ Partial Public Class SqlSession
                 results.Add(r)
             Case "sp_helptext"
                 results.Add(HelpText(ArgText(Arg(positional, named, 0, "@objname"))))
-            Case "sp_executesql"
-                Dim sql = ArgText(Arg(positional, named, 0, "@stmt"))
-                Dim saved = _params
-                Dim ps As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-                For Each kv In named
-                    If kv.Key.ToLowerInvariant() <> "@stmt" AndAlso kv.Key.ToLowerInvariant() <> "@params" Then ps(kv.Key) = kv.Value
-                Next
-                _params = ps
-                Try
-                    RunBatch(sql, results)
-                Finally
-                    _params = saved
-                End Try
             Case Else
-                If Meta Is Nothing OrElse Meta.FindProc(name) Is Nothing Then Throw New SqlServerError(2812, "Could not find stored procedure '" & name & "'.")
+                Throw New SqlServerError(2812, "Could not find stored procedure '" & name & "'.")
         End Select
     End Sub
 
@@ -385,8 +372,7 @@ Partial Public Class SqlSession
         Dim m = RequireMeta()
         Dim n = LastNamePart(If(objname, ""))
         Dim t = m.FindTable(n)
-        Dim p = m.FindProc(n)
-        If t Is Nothing AndAlso p Is Nothing Then Throw New SqlServerError(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (OBJECT) is wrong.", 11)
+        If t Is Nothing Then Throw New SqlServerError(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (OBJECT) is wrong.", 11)
         If m.ObjectExists(newname) AndAlso Not String.Equals(n, newname, StringComparison.OrdinalIgnoreCase) Then
             Throw New SqlServerError(15335, "Error: The new name '" & newname & "' is already in use as a OBJECT name and would cause a duplicate that is not permitted.", 11)
         End If
@@ -398,8 +384,6 @@ Partial Public Class SqlSession
                                  Dim trg = DbMeta.IdentityTriggerSql(t, t.Name)
                                  If trg <> "" Then DbMeta.Exec(_cn, trg)
                              End Sub)
-        Else
-            p.Name = newname
         End If
         SaveMeta()
     End Sub
@@ -448,19 +432,6 @@ Partial Public Class SqlSession
         SqlInstance.ForgetMeta(e.FullPath)
         _inst.Databases.Add(e)
         _inst.SaveCatalog()
-    End Sub
-
-    Private Sub UseDatabase(ByVal name As String)
-        Dim e As DatabaseEntry = Nothing
-        If name.ToLowerInvariant() <> "master" Then
-            e = _inst.FindDatabase(name)
-            If e Is Nothing Then Throw New SqlServerError(911, "Database '" & name & "' does not exist. Make sure that the name is entered correctly.")
-        End If
-        _cn.Dispose()
-        _attached.Clear()
-        _catalogs.Clear()
-        _db = e
-        _cn = SqlInstance.OpenConnection(If(e Is Nothing, Nothing, e.FullPath), False, Me)
     End Sub
 
     ''' <summary>DBCC SHRINKFILE (n, TRUNCATEONLY | size): one row, the 5th column the used 8 KB pages.</summary>

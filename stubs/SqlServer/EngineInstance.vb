@@ -43,12 +43,6 @@ Public Class SqlInstance
         End Get
     End Property
 
-    Public ReadOnly Property Address As String
-        Get
-            Return _address
-        End Get
-    End Property
-
     Private ReadOnly Property CatalogFile As String
         Get
             Return _name & ".catalog"

@@ -215,7 +215,6 @@ End Module
 
 ''' <summary>One database's SQL Server metadata, loaded from and saved to its SQLite file.</summary>
 Public Class DbMeta
-    Public Path As String
     Public Tables As New List(Of TableMeta)
     Public Procs As New List(Of ProcMeta)
     Public NextId As Integer = 1077578877
@@ -292,7 +291,7 @@ Public Class DbMeta
     Public Shared Function Load(ByVal cn As SqliteConnection, ByVal schema As String, ByVal path As String) As DbMeta
         EnsureTables(cn, schema)
         VersionSeq += 1
-        Dim m As New DbMeta With {.Path = path, .Version = VersionSeq}
+        Dim m As New DbMeta With {.Version = VersionSeq}
         Using cmd = cn.CreateCommand()
             cmd.CommandText = "SELECT name, id, pkname, pkcols FROM " & schema & ".__tables ORDER BY rowid"
             Using r = cmd.ExecuteReader()

@@ -249,8 +249,6 @@ Partial Public Class SqlSession
                 Backup(DirectCast(st, BackupDatabaseStatement))
             Case TypeOf st Is CreateProcedureStatement
                 Throw New SqlServerError(111, "'CREATE/ALTER PROCEDURE' must be the first statement in a query batch.", 15)
-            Case TypeOf st Is UseStatement
-                UseDatabase(DirectCast(st, UseStatement).DatabaseName.Value)
             Case Else
                 Dim t = _tokens(st.FirstTokenIndex).Text
                 Throw New SqlServerError(102, "Incorrect syntax near '" & t & "'.", 15)
@@ -540,7 +538,6 @@ Partial Public Class SqlSession
         If Not isTable AndAlso Not isProc Then Return DBNull.Value
         Select Case CStr(prop).ToLowerInvariant()
             Case "isprocedure" : Return If(isProc, 1L, 0L)
-            Case "isusertable", "istable" : Return If(isTable, 1L, 0L)
         End Select
         Return DBNull.Value
     End Function
@@ -554,7 +551,6 @@ Partial Public Class SqlSession
         If c Is Nothing Then Return DBNull.Value
         Select Case CStr(prop).ToLowerInvariant()
             Case "isidentity" : Return If(c.Identity, 1L, 0L)
-            Case "allowsnull" : Return If(c.Nullable, 1L, 0L)
         End Select
         Return DBNull.Value
     End Function

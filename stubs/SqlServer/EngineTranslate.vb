@@ -151,8 +151,6 @@ Public Module SqlValues
         cn.CreateFunction(Of Object, Object, Object)("tsql_convert", Function(t, v) Wrap(session, Function() ConvertValue(CStr(t), v, Nothing)), True)
         cn.CreateFunction(Of Object, Object, Object, Object)("tsql_convert", Function(t, v, s) Wrap(session, Function() ConvertValue(CStr(t), v, s)), True)
         cn.CreateFunction(Of Object, Object, Object)("tsql_left", Function(s, n) If(TypeOf s Is DBNull OrElse TypeOf n Is DBNull, DBNull.Value, CObj(LeftText(NumText(s), CInt(CDbl(ToDouble(n)))))), True)
-        cn.CreateFunction(Of Object, Object, Object)("tsql_right", Function(s, n) If(TypeOf s Is DBNull OrElse TypeOf n Is DBNull, DBNull.Value, CObj(RightText(NumText(s), CInt(CDbl(ToDouble(n)))))), True)
-        cn.CreateFunction(Of Object, Object)("tsql_len", Function(s) If(TypeOf s Is DBNull, DBNull.Value, CObj(CLng(NumText(s).TrimEnd(" "c).Length))), True)
         If session IsNot Nothing Then
             cn.CreateFunction(Of Object, Object)("object_id", Function(n) session.ObjectId(n), False)
             cn.CreateFunction(Of Object, Object, Object)("object_id", Function(n, t) session.ObjectId(n), False)
@@ -173,11 +171,6 @@ Public Module SqlValues
     Private Function LeftText(ByVal s As String, ByVal n As Integer) As String
         If n < 0 Then Return ""
         Return If(s.Length > n, s.Substring(0, n), s)
-    End Function
-
-    Private Function RightText(ByVal s As String, ByVal n As Integer) As String
-        If n < 0 Then Return ""
-        Return If(s.Length > n, s.Substring(s.Length - n), s)
     End Function
 End Module
 
@@ -203,9 +196,6 @@ Friend Class FragmentCollector
         Add(node)
     End Sub
     Public Overrides Sub Visit(ByVal node As LeftFunctionCall)
-        Add(node)
-    End Sub
-    Public Overrides Sub Visit(ByVal node As RightFunctionCall)
         Add(node)
     End Sub
     Public Overrides Sub Visit(ByVal node As CastCall)
@@ -285,11 +275,7 @@ Public Class SqlTranslator
             Dim n = DirectCast(node, Identifier).Value.ToLowerInvariant()
             Select Case n
                 Case "getdate" : Return "tsql_getdate"
-                Case "isnull" : Return "ifnull"
                 Case "left" : Return "tsql_left"
-                Case "right" : Return "tsql_right"
-                Case "len" : Return "tsql_len"
-                Case "substring" : Return "substr"
             End Select
             Return n
         End If
@@ -302,7 +288,6 @@ Public Class SqlTranslator
             Return "tsql_convert('" & RawText(cc.DataType) & "', " & Tx(cc.Parameter) & ")"
         End If
         If TypeOf node Is LeftFunctionCall Then Return "tsql_left(" & String.Join(", ", DirectCast(node, LeftFunctionCall).Parameters.Select(Function(p) Tx(p))) & ")"
-        If TypeOf node Is RightFunctionCall Then Return "tsql_right(" & String.Join(", ", DirectCast(node, RightFunctionCall).Parameters.Select(Function(p) Tx(p))) & ")"
         If TypeOf node Is TopRowFilter Then Return ""
         If TypeOf node Is QuerySpecification Then
             Dim qs = DirectCast(node, QuerySpecification)

@@ -167,7 +167,6 @@ Public Class TdsConnection
     End Sub
 
     Private Function Execute(ByVal work As Func(Of List(Of StatementResult))) As List(Of StatementResult)
-        Dim before = session.Database
         Dim results As List(Of StatementResult)
         Try
             results = work()
@@ -176,7 +175,6 @@ Public Class TdsConnection
         Catch ex As Exception
             results = New List(Of StatementResult) From {New StatementResult With {.ErrorNumber = 50000, .ErrorMessage = ex.Message}}
         End Try
-        If session.Database <> before Then w.EnvChange(1, session.Database, before)
         Return results
     End Function
 

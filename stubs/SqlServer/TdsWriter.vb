@@ -35,12 +35,6 @@ Public Class TdsWriter
         U16(s.Length) : Bytes(Encoding.Unicode.GetBytes(s))
     End Sub
 
-    Public ReadOnly Property Length As Long
-        Get
-            Return buf.Length
-        End Get
-    End Property
-
     ''' <summary>Sends what was written as one message of packets no larger than packetSize, then clears it.</summary>
     Public Sub Flush(ByVal stream As Stream, ByVal packetType As Integer, ByVal packetSize As Integer)
         Dim data = buf.ToArray()
