@@ -376,15 +376,13 @@ Partial Public Class SqlSession
         If m.ObjectExists(newname) AndAlso Not String.Equals(n, newname, StringComparison.OrdinalIgnoreCase) Then
             Throw New SqlServerError(15335, "Error: The new name '" & newname & "' is already in use as a OBJECT name and would cause a duplicate that is not permitted.", 11)
         End If
-        If t IsNot Nothing Then
-            DbMeta.InTx(_cn, Sub()
-                                 DbMeta.Exec(_cn, "DROP TRIGGER IF EXISTS " & Q("__id_" & t.Name))
-                                 DbMeta.Exec(_cn, "ALTER TABLE " & Q(t.Name) & " RENAME TO " & Q(newname))
-                                 t.Name = newname
-                                 Dim trg = DbMeta.IdentityTriggerSql(t, t.Name)
-                                 If trg <> "" Then DbMeta.Exec(_cn, trg)
-                             End Sub)
-        End If
+        DbMeta.InTx(_cn, Sub()
+                             DbMeta.Exec(_cn, "DROP TRIGGER IF EXISTS " & Q("__id_" & t.Name))
+                             DbMeta.Exec(_cn, "ALTER TABLE " & Q(t.Name) & " RENAME TO " & Q(newname))
+                             t.Name = newname
+                             Dim trg = DbMeta.IdentityTriggerSql(t, t.Name)
+                             If trg <> "" Then DbMeta.Exec(_cn, trg)
+                         End Sub)
         SaveMeta()
     End Sub
 

@@ -127,7 +127,7 @@ Public Class SqlInstance
         Dim m As DbMeta = Nothing
         If MetaCache.TryGetValue(fullPath, m) Then Return m
         Using cn = OpenConnection(fullPath, False, Nothing)
-            m = DbMeta.Load(cn, "main", fullPath)
+            m = DbMeta.Load(cn, "main")
         End Using
         MetaCache(fullPath) = m
         Return m

@@ -288,7 +288,7 @@ Public Class DbMeta
         End Using
     End Sub
 
-    Public Shared Function Load(ByVal cn As SqliteConnection, ByVal schema As String, ByVal path As String) As DbMeta
+    Public Shared Function Load(ByVal cn As SqliteConnection, ByVal schema As String) As DbMeta
         EnsureTables(cn, schema)
         VersionSeq += 1
         Dim m As New DbMeta With {.Version = VersionSeq}
