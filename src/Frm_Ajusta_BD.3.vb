@@ -327,7 +327,7 @@ Partial Public Class Frm_Ajusta_BD
                 End If
             End If
 
-
+            ajustaPlanoContasCompras = True
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

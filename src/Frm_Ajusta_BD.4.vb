@@ -231,17 +231,21 @@ VerificaNovamente:
 
             strSQLCampo += "[" & gdvOriginal_C.GetRowCellDisplayText(row, "COLUMN_NAME") & "] " & "[" & gdvOriginal_C.GetRowCellDisplayText(row, "DATA_TYPE") & "] "
 
-            ' Only character types get a length. Types outside these cases get neither a length
-            ' nor a default.
+            ' Only character types get a length (a maximum-size column reports -1, written MAX), and
+            ' decimal types their precision and scale. Types outside these cases get neither a
+            ' length nor a default.
             Select Case UCase(gdvOriginal_C.GetRowCellDisplayText(row, "DATA_TYPE"))
                 Case "NVARCHAR", "CHAR", "VARCHAR"
-                    strSQLCampo += "(" & gdvOriginal_C.GetRowCellDisplayText(row, "CHARACTER_MAXIMUM_LENGTH") & ")"
+                    strSQLCampo += "(" & Replace(gdvOriginal_C.GetRowCellDisplayText(row, "CHARACTER_MAXIMUM_LENGTH"), "-1", "MAX") & ")"
 
                     If gdvOriginal_C.GetRowCellDisplayText(row, "COLUMN_DEFAULT") <> "" Then
                         strSQLCampo += " DEFAULT " & gdvOriginal_C.GetRowCellDisplayText(row, "COLUMN_DEFAULT")
                     End If
 
-                Case "BIGINT", "INT", "NUMERIC"
+                Case "BIGINT", "INT", "NUMERIC", "DECIMAL"
+                    If UCase(gdvOriginal_C.GetRowCellDisplayText(row, "DATA_TYPE")) = "NUMERIC" Or UCase(gdvOriginal_C.GetRowCellDisplayText(row, "DATA_TYPE")) = "DECIMAL" Then
+                        strSQLCampo += "(" & gdvOriginal_C.GetRowCellDisplayText(row, "NUMERIC_PRECISION") & ", " & gdvOriginal_C.GetRowCellDisplayText(row, "NUMERIC_SCALE") & ")"
+                    End If
                     strPrimary = fieldPrimary(tb)
                     ' A PRIMARY KEY clause is added only when this column is the first key column
                     ' that fieldPrimary returns.
@@ -273,11 +277,12 @@ VerificaNovamente:
 
             strIsNullAble = UCase(gdvOriginal_C.GetRowCellDisplayText(row, "IS_NULLABLE")).Trim
 
-            If strIsNullAble = "NO" Then
+            ' SQL Server adds a NOT NULL column to a table that holds rows only with a default, so
+            ' one that gets neither a default nor the key here is added as NULL. An identity column
+            ' is always made NOT NULL, even when the original reports it as nullable.
+            If strIsNullAble = "NO" And (InStr(strSQLCampo, " DEFAULT ") > 0 Or strPrimaryNome <> "") Then
                 strSQLCampo += " NOT NULL,"
             Else
-                ' An identity column is always made NOT NULL, even when the original reports it as
-                ' nullable.
                 If strIdentity = "" Or Not gdvOriginal_C.GetRowCellDisplayText(row, "COLUMN_NAME") = strIdentity Then
                     strSQLCampo += " NULL,"
                 Else
@@ -331,9 +336,11 @@ VerificaNovamente:
                 strSQLCampos += "[" & gdvOriginal_C.GetRowCellDisplayText(intCont, "DATA_TYPE") & "] "
                 Select Case UCase(gdvOriginal_C.GetRowCellDisplayText(intCont, "DATA_TYPE"))
                     Case "NVARCHAR", "CHAR", "VARCHAR"
-                        strSQLCampos += "(" & gdvOriginal_C.GetRowCellDisplayText(intCont, "CHARACTER_MAXIMUM_LENGTH") & ")"
+                        strSQLCampos += "(" & Replace(gdvOriginal_C.GetRowCellDisplayText(intCont, "CHARACTER_MAXIMUM_LENGTH"), "-1", "MAX") & ")"
+                    Case "DECIMAL", "NUMERIC"
+                        strSQLCampos += "(" & gdvOriginal_C.GetRowCellDisplayText(intCont, "NUMERIC_PRECISION") & ", " & gdvOriginal_C.GetRowCellDisplayText(intCont, "NUMERIC_SCALE") & ")"
                     ' Only BIGINT and INT are checked for identity here, while fieldsMake also
-                    ' checks NUMERIC.
+                    ' checks NUMERIC and DECIMAL.
                     Case "BIGINT", "INT"
                         strCreateIDENTITY = fieldIdentity(gdvOriginal.GetRowCellDisplayText(row, "TABLE_NAME"))
                         If Not strCreateIDENTITY = "" And UCase(gdvOriginal_C.GetRowCellDisplayText(intCont, "COLUMN_NAME")) = UCase(strCreateIDENTITY) Then
@@ -368,16 +375,10 @@ VerificaNovamente:
             End If
 
             ' strPKIdentity is set only when an identity column was found, so tables without one
-            ' keep the columns exactly as created.
+            ' keep the columns exactly as created. The primary key goes on the original's key
+            ' column, which keeps its type and place.
             If Trim(strPKIdentity) <> "" Then
-                If Not executeQuery("ALTER TABLE [dbo].[" & gdvOriginal.GetRowCellDisplayText(row, "TABLE_NAME") & "] DROP COLUMN [" & strPKIdentity & "]", False) Then
-                    tableMake = False
-                    Exit Function
-                End If
-
-                ' The primary key column is re-added as a bigint identity primary key; because
-                ' ALTER TABLE ADD appends, it becomes the last column of the table.
-                If Not executeQuery("ALTER TABLE [dbo].[" & gdvOriginal.GetRowCellDisplayText(row, "TABLE_NAME") & "] ADD [" & strPKIdentity & "] [bigint] IDENTITY (1, 1) " & " Not NULL PRIMARY KEY ( [" & strPKIdentity & "] )", False) Then
+                If Not executeQuery("ALTER TABLE [dbo].[" & gdvOriginal.GetRowCellDisplayText(row, "TABLE_NAME") & "] ADD PRIMARY KEY ( [" & strPKIdentity & "] )", False) Then
                     tableMake = False
                     Exit Function
                 End If
@@ -419,7 +420,7 @@ VerificaNovamente:
             ' Unlike the other methods, errors here are rethrown to the caller instead of shown.
             Throw ex
         Finally
-            dr.Close()
+            If dr IsNot Nothing Then dr.Close()
             cm.Dispose()
             cn.Dispose()
             cn.Close()
@@ -438,9 +439,8 @@ VerificaNovamente:
         Try
             If loadGrid(GridControl5, ogConexao, _
                         "SELECT DISTINCT(so.name) " & _
-                        "FROM syscolumns sc,master..systypes st,sysobjects so " & _
-                        "WHERE sc.id in (select id from sysobjects where type ='P') AND " & _
-                        "so.type ='P' AND sc.type = st.type") Then
+                        "FROM sysobjects so " & _
+                        "WHERE so.type ='P'") Then
                 loadStored = True
             Else
                 loadStored = False
@@ -480,10 +480,12 @@ VerificaNovamente:
                 ' Names starting with "DT_", "SYS" or "**" are skipped; every other procedure is
                 ' dropped if it exists and then recreated from the text that textoStored reads.
                 If Not Mid(UCase(GridView9.GetRowCellDisplayText(intRow, "name")), 1, 3) = "DT_" And Not Mid(UCase(GridView9.GetRowCellDisplayText(intRow, "name")), 1, 3) = "SYS" And Not Mid(UCase(GridView9.GetRowCellDisplayText(intRow, "name")), 1, 2) = "**" Then
-                    ' The drop runs first because the recreated text is a CREATE statement, which
-                    ' would fail while a procedure of that name still exists.
+                    ' The text is read before the drop, so a procedure whose text can't be read is
+                    ' kept. The drop runs before the CREATE, which would fail while a procedure of
+                    ' that name still exists; a failed CREATE ends with False.
+                    Dim strTexto As String = textoStored(GridView9.GetRowCellDisplayText(intRow, "name"))
                     executeQuery("if exists (select * from dbo.sysobjects where id = object_id(N'[dbo].[" & GridView9.GetRowCellDisplayText(intRow, "name") & "]') and OBJECTPROPERTY(id, N'IsProcedure') = 1) drop procedure [dbo].[" & GridView9.GetRowCellDisplayText(intRow, "name") & "]", False)
-                    executeQuery(textoStored(GridView9.GetRowCellDisplayText(intRow, "name")), False)
+                    If Not executeQuery(strTexto, False) Then Exit Function
                     intCont += 1
                 End If
             Next

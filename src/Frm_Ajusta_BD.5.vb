@@ -29,7 +29,11 @@ Partial Public Class Frm_Ajusta_BD
                 For vContador = 0 To gdvOriginal.RowCount - 1
                     ' Scales the row index to 0-100, e.g. row 24 of 50 gives CInt(24 / 49 * 100) =
                     ' 49.
-                    pbStatus.Position = CInt(vContador / (gdvOriginal.RowCount - 1) * 100)
+                    If gdvOriginal.RowCount - 1 = 0 Then
+                        pbStatus.Position = 100
+                    Else
+                        pbStatus.Position = CInt(vContador / (gdvOriginal.RowCount - 1) * 100)
+                    End If
                     frmEvent()
 
                     ' InStr returns 0 when the fragment is absent. A table is kept if its name
@@ -62,8 +66,11 @@ Partial Public Class Frm_Ajusta_BD
                         ' 0 removes the command time limit, so deletes on large tables are not cut
                         ' off.
                         pCmd.CommandTimeout = 0
-                        pCmd.ExecuteNonQuery()
-                        pCon.Close()
+                        Try
+                            pCmd.ExecuteNonQuery()
+                        Finally
+                            pCon.Close()
+                        End Try
                     End If
                 Next
             End If
@@ -85,7 +92,7 @@ Partial Public Class Frm_Ajusta_BD
             baseCompact(ogConexao, 2, 20)
             pbStatus.Position = 100
             frmEvent()
-
+            Return True
 
         Catch vExceção As Exception
             MsgBox(vExceção.Message)

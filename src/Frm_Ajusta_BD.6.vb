@@ -147,9 +147,8 @@ Partial Public Class Frm_Ajusta_BD
                 Exit Function
             End If
 
-            ' Valor Líquido is set from Valor Total, not from itself. For example, total -80 and
-            ' net -78 both become 80.
-            Call executeQuery("UPDATE [Recebimentos] SET [Valor Total] = ABS([Valor Total]), [Valor Líquido] = ABS([Valor Total])" & _
+            ' Each value keeps its own figure. For example, total -80 and net -78 become 80 and 78.
+            Call executeQuery("UPDATE [Recebimentos] SET [Valor Total] = ABS([Valor Total]), [Valor Líquido] = ABS([Valor Líquido])" & _
                                 " WHERE [Tipo Pagamento] = 'SANGRIA DINHEIRO' AND [Valor Total] < 0", False)
 
             ' Raises Pontos Acumulados to at least Pontos, so 10 accumulated with 25 points

@@ -270,9 +270,8 @@ Partial Public Class Frm_Ajusta_BD
                     executeQuery("UPDATE [Configurações Periféricos] SET [Caminho TEF Discado] = " & ComCls.C_strCampo(_sTefPadrao, , 1))
                 End If
 
-                ' Reads the same section and key as the dial-up path, so both columns receive the
-                ' same value.
-                Dim _sTefDedicado As String = ComCls.ReadConfig("TEF Padrao", "Caminho", "C:\TEF_DIAL\", ComCls.arqConfig)
+                ' Without its own setting the dedicated path takes the dial-up path's value.
+                Dim _sTefDedicado As String = ComCls.ReadConfig("TEF Dedicado", "Caminho", _sTefPadrao, ComCls.arqConfig)
                 If ComCls.CampoOptional(lcConexao, "SELECT [Caminho TEF Dedicado] FROM [Configurações Periféricos]", False, True, "Caminho TEF Dedicado") = False OrElse _
                     UCase(ComCls.Retorno1) <> UCase(_sTefDedicado) Then
                     executeQuery("UPDATE [Configurações Periféricos] SET [Caminho TEF Dedicado] = " & ComCls.C_strCampo(_sTefDedicado, , 1))

@@ -55,7 +55,7 @@ Partial Public Class Frm_Ajusta_BD
                 cn.Close()
             End If
 
-            ajustaCampoSerieECF = False
+            ajustaCampoSerieECF = True
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -149,6 +149,7 @@ Partial Public Class Frm_Ajusta_BD
 
                     If Not executeQuery(sql, False) Then
                         financeiroCorrige = False
+                        cnOrigem.Close()
                         Exit Function
                     End If
 
@@ -158,7 +159,7 @@ Partial Public Class Frm_Ajusta_BD
                     ' withdrawals to cash again.
                     sql = "UPDATE Recebimentos SET "
 
-                    sql += "[Valor Total] = ABS([Valor Total]), [Valor Líquido] = ABS([Valor Total]) "
+                    sql += "[Valor Total] = ABS([Valor Total]), [Valor Líquido] = ABS([Valor Líquido]) "
 
                     sql = sql + " WHERE [Tipo Pagamento] = 'SANGRIA DINHEIRO' AND " & _
                                 "[Data Caixa] = " & ComCls.C_dateCampo(sdr("Data Caixa")) & " AND " & _
@@ -168,10 +169,12 @@ Partial Public Class Frm_Ajusta_BD
 
                     If Not executeQuery(sql, False) Then
                         financeiroCorrige = False
+                        cnOrigem.Close()
                         Exit Function
                     End If
                 End If
             End While
+            cnOrigem.Close()
 
             financeiroCorrige = True
         Catch ex As Exception
@@ -360,6 +363,7 @@ Partial Public Class Frm_Ajusta_BD
 
             cmm.Parameters.Add("@Modelo", SqlDbType.VarChar, 255).Value = CodigoImpressora
             cmm.Parameters.Add("@Foto", SqlDbType.Binary, nArquivo.Length).Value = ImageData
+            lector.Close()
 
             cmm.Connection.Open()
             ' This matches every row with that model name. If none exists, nothing changes and the

@@ -13,6 +13,10 @@ Public Class EndToEndTests
         Return If(rows.Rows.Count = 0, Nothing, rows.Rows(0))
     End Function
 
+    Private Function Numeric(ByVal cn As String, ByVal table As String, ByVal name As String) As Integer()
+        Return Query(cn, "SELECT NUMERIC_PRECISION, NUMERIC_SCALE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = '" & table & "' AND COLUMN_NAME = '" & name & "'").Rows(0).ItemArray.Select(Function(v) CInt(v)).ToArray()
+    End Function
+
     Private Function Count(ByVal cn As String, ByVal table As String) As Integer
         Return CInt(Scalar(cn, "SELECT COUNT(*) FROM [" & table & "]"))
     End Function
@@ -27,7 +31,7 @@ Public Class EndToEndTests
 
     <Fact>
     Public Sub TheUpdateBringsProductionUpToTheReferenceAndEnds()
-        Using store As New StoreRun(StoreConfig & "Backup=1" & vbLf)
+        Using store As New StoreRun(StoreConfig & "Backup=1" & vbLf & "[TEF Dedicado]" & vbLf & "Caminho=C:\TEF_DED\" & vbLf)
             Dim folder As String = store.Folder
             PrepareStore(folder, True)
             ' Mono starts "C:\Ms\..." as /Ms/...; the file checked for is the one in the working folder.
@@ -67,15 +71,22 @@ Public Class EndToEndTests
             Assert.Equal(0, Count(Original, "Recebimentos"))
             Assert.False(HasTable(Original, "Hardlocks"))
             Assert.False(HasTable(Loja, "Hardlocks"))
-            ' 6: the reference-only table, its identity key re-made as the last column.
-            Assert.True(HasTable(Loja, "Cartoes Presente"))
-            Assert.Equal(1, CInt(Scalar(Loja, "SELECT COLUMNPROPERTY(object_id('Cartoes Presente'), 'Código', 'IsIdentity')")))
-            Assert.Equal("bigint", Column(Loja, "Cartoes Presente", "Código")("DATA_TYPE"))
-            Assert.Equal("Código", CStr(Scalar(Loja, "SELECT B.COLUMN_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS A, INFORMATION_SCHEMA.CONSTRAINT_COLUMN_USAGE B WHERE CONSTRAINT_TYPE = 'PRIMARY KEY' AND A.CONSTRAINT_NAME = B.CONSTRAINT_NAME AND A.TABLE_NAME = 'Cartoes Presente'")))
+            ' 6: the reference-only tables, the identity key keeping its type; a key apart from the identity column.
+            For Each table As String() In {({"Cartoes Presente", "Código", "Código"}), ({"Vales Troca", "Controle", "Número"})}
+                Assert.True(HasTable(Loja, table(0)))
+                Assert.Equal(1, CInt(Scalar(Loja, "SELECT COLUMNPROPERTY(object_id('" & table(0) & "'), '" & table(1) & "', 'IsIdentity')")))
+                Assert.Equal("int", Column(Loja, table(0), table(1))("DATA_TYPE"))
+                Assert.Equal(table(2), CStr(Scalar(Loja, "SELECT B.COLUMN_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS A, INFORMATION_SCHEMA.CONSTRAINT_COLUMN_USAGE B WHERE CONSTRAINT_TYPE = 'PRIMARY KEY' AND A.CONSTRAINT_NAME = B.CONSTRAINT_NAME AND A.TABLE_NAME = '" & table(0) & "'")))
+            Next
             Assert.Equal({"nvarchar", 60, "NO", "('')"}, Column(Loja, "Cartoes Presente", "Nome").ItemArray)
             Assert.Equal("((0))", Column(Loja, "Cartoes Presente", "Valor")("COLUMN_DEFAULT"))
-            ' 7: the reference-only column.
+            Assert.Equal({10, 2}, Numeric(Loja, "Vales Troca", "Valor"))
+            Assert.Equal(-1, Column(Loja, "Vales Troca", "Observação")("CHARACTER_MAXIMUM_LENGTH"))
+            ' 7: the reference-only columns; a NOT NULL one without a default goes into the filled table as NULL.
             Assert.Equal({"nvarchar", 30, "NO", "('')"}, Column(Loja, "Estoque", "Código Barras").ItemArray)
+            Assert.Equal({10, 3}, Numeric(Loja, "Estoque", "Peso"))
+            Assert.Equal(-1, Column(Loja, "Estoque", "Descrição")("CHARACTER_MAXIMUM_LENGTH"))
+            Assert.Equal({"nvarchar", 5, "YES", DBNull.Value}, Column(Loja, "Estoque", "Unidade").ItemArray)
             ' 8: the reference-owned rows.
             Assert.Equal({"Rio de Janeiro", "São Paulo"}, Query(Loja, "SELECT [Nome UF] FROM [IBGE UF] ORDER BY [Codigo IBGE]").Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
             ' 9: corrections.
@@ -96,6 +107,7 @@ Public Class EndToEndTests
             Assert.Equal("T", CStr(Scalar(Loja, "SELECT MIN([IAT]) FROM [Estoque]")))
             Assert.Equal(True, CBool(Scalar(Loja, "SELECT [Bloqueia Produto] FROM [Configurações Controles]")))
             Assert.Equal(2, Count(Loja, "Tabelas Copiar Local"))
+            Assert.Equal({"C:\TEF_DIAL\", "C:\TEF_DED\"}, Query(Loja, "SELECT [Caminho TEF Discado], [Caminho TEF Dedicado] FROM [Configurações Periféricos]").Rows(0).ItemArray)
             ' 12: the reference's procedure, aimed at the production database.
             Assert.Contains("[LOJA].dbo.[Produto]", ProcedureText(Loja, "Vendas_Loja"))
             Assert.False(File.Exists(InFolder(folder, "C:\Ms\SelleRioNet\novainstalacao.txt")))
@@ -157,7 +169,7 @@ Public Class EndToEndTests
         Using store As New StoreRun(StoreConfig)
             Dim folder As String = store.Folder
             PrepareStore(folder, True)
-            Execute(Loja, "CREATE TABLE [Mesas Local] ([Mesa] int NULL)" & vbLf & "CREATE TABLE [Garçons Local] ([Nome] nvarchar(50) NULL)")
+            Execute(Loja, "CREATE TABLE [Mesas Local] ([Mesa] int NULL)" & vbLf & "CREATE TABLE [Garçons Local] ([Nome] nvarchar(50) NULL)" & vbLf & "CREATE TABLE [Caixas Local] ([Caixa] int NULL)")
             Dim boxes As Dictionary(Of String, Integer) = RunProgram(folder, "Return", 600)
             Assert.Equal(1, boxes("bd.net"))
             Assert.False(HasTable(Loja, "Cartoes Presente"))

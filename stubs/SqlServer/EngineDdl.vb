@@ -52,6 +52,7 @@ Partial Public Class SqlSession
         Dim c = TypedColumn(cd.ColumnIdentifier.Value, cd.DataType)
         Dim explicitNull As Boolean? = Nothing
         If cd.IdentityOptions IsNot Nothing Then
+            If t.Columns.Any(Function(x) x.Identity) Then Throw New SqlServerError(2744, "Multiple identity columns specified for table '" & t.Name & "'. Only one identity column per table is allowed.")
             c.Identity = True
             If cd.IdentityOptions.IdentitySeed IsNot Nothing Then c.Seed = CLng(Val(StripParens(FragText(cd.IdentityOptions.IdentitySeed))))
             If cd.IdentityOptions.IdentityIncrement IsNot Nothing Then c.Incr = CLng(Val(StripParens(FragText(cd.IdentityOptions.IdentityIncrement))))

@@ -5,6 +5,7 @@ CREATE TABLE [Cotação de Preços] ([Controle] bigint IDENTITY (1, 1) NOT NULL,
 INSERT INTO [IBGE UF] VALUES (35, 'SP', 'SAO PAULO ANTIGO')
 INSERT INTO [Configurações Balcão] VALUES (1, 5)
 INSERT INTO [Configurações Controles] VALUES (NULL, NULL, NULL, NULL)
+INSERT INTO [Configurações Periféricos] VALUES ('ECF', 'C:\TEF_DIAL\', 'C:\TEF_DIAL\', 2, 'C:\HIPERTEF\')
 INSERT INTO [Hardlocks] VALUES ('HL-1')
 INSERT INTO [CFOP] ([Código CFOP], [Nome CFOP]) VALUES ('5102', 'Venda')
 INSERT INTO [Cotação de Preços] ([Código Cotação], [Preço Fornecedor4]) VALUES (7, 12.5)
