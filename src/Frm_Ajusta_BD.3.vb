@@ -409,6 +409,7 @@ Partial Public Class Frm_Ajusta_BD
                     End If
                 Next
             End If
+            ajustaOrdemTouch = True
         Catch ex As Exception
             'mostra a mensagem de erro
             MsgBox(ex.Message)
