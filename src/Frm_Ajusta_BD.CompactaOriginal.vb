@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic
 Imports System
-Imports IOLib
+Imports System.IO
 Imports System.Data.SqlClient
 
 
