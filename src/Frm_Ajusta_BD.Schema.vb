@@ -31,7 +31,7 @@ VerificaNovamente:
 
                 ' An original with fewer columns than the database in use stops the whole update.
                 If gdvOriginal_C.RowCount < gdvComum_C.RowCount Then
-                    MsgBox("O banco de dados original (tabela " & strTabela & ") está com uma versão anterior ao banco de dados em uso, não é possível atualizar!", 48, "bd.net")
+                    MsgBox("O banco de dados original (tabela " & strTabela & ") está com uma versão anterior ao banco de dados em uso, não é possível atualizar!", MsgBoxStyle.Exclamation, "bd.net")
                     Exit Function
                 End If
 
@@ -57,7 +57,7 @@ VerificaNovamente:
                         If fieldsMake(strTabela, intRowC) Then
                             GoTo VerificaNovamente
                         Else
-                            MsgBox("Ocorreu um erro ao criar o campo (" & gdvOriginal_C.GetRowCellDisplayText(intRowC, "COLUMN_NAME") & ") na tabela (" & strTabela & ")", 16, "bd.net")
+                            MsgBox("Ocorreu um erro ao criar o campo (" & gdvOriginal_C.GetRowCellDisplayText(intRowC, "COLUMN_NAME") & ") na tabela (" & strTabela & ")", MsgBoxStyle.Critical, "bd.net")
                             Exit Function
                         End If
 
@@ -84,7 +84,7 @@ VerificaNovamente:
             ' An original with fewer tables than the database in use is rejected before anything
             ' is created.
             If gdvOriginal.RowCount < gdvComum.RowCount Then
-                MsgBox("O banco de dados original está com uma versão anterior ao banco de dados em uso, não é possível atualizar!", 48, "bd.net")
+                MsgBox("O banco de dados original está com uma versão anterior ao banco de dados em uso, não é possível atualizar!", MsgBoxStyle.Exclamation, "bd.net")
                 Exit Function
             End If
 
@@ -108,7 +108,7 @@ VerificaNovamente:
                         tableLoads()
                         GoTo VerificaNovamente
                     Else
-                        MsgBox("Ocorreu um erro ao criar a tabela (" & gdvOriginal.GetRowCellDisplayText(intRow, "TABLE_NAME") & ")", 16, "bd.net")
+                        MsgBox("Ocorreu um erro ao criar a tabela (" & gdvOriginal.GetRowCellDisplayText(intRow, "TABLE_NAME") & ")", MsgBoxStyle.Critical, "bd.net")
                         Exit Function
                     End If
 

@@ -152,7 +152,7 @@ Module Modulo
             Return True
         Catch Exp As Exception
             If sRemoto Then
-                MsgBox(Exp.Message, 16, "bd.net")
+                MsgBox(Exp.Message, MsgBoxStyle.Critical, "bd.net")
                 End
             Else
                 ' Copies the original files only when the data file is missing, so an existing
@@ -165,7 +165,7 @@ Module Modulo
                 ' Apostrophes are doubled so a database name containing one stays inside the
                 ' string literal.
                 If Not baseAtach("EXEC sp_attach_db '" & Replace(baseConfig, "'", "''") & "','C:\Ms\SelleRioNet\Dados\SELLERIONET.MDF','C:\Ms\SelleRioNet\Dados\SELLERIONET_log.LDF'") Then
-                    MsgBox("Não foi possível anexar o banco de dados, reinicie o Windows e tente novamente!", 48, "bd.net")
+                    MsgBox("Não foi possível anexar o banco de dados, reinicie o Windows e tente novamente!", MsgBoxStyle.Exclamation, "bd.net")
                     End
                 End If
 
@@ -291,7 +291,7 @@ Module Modulo
             End If
             Return True
         Catch Exp As Exception
-            MsgBox(Exp.Message, 16, "bd.net")
+            MsgBox(Exp.Message, MsgBoxStyle.Critical, "bd.net")
             End
         Finally
             Conexao.Close()
