@@ -68,7 +68,7 @@ Partial Public Class Frm_Ajusta_BD
             Dim caminho As String = "C:\Ms\SelleRioNet\Dados\Fechamentos\Impressos\"
             Dim diCaminho As New DirectoryInfo(caminho)
             Dim nNome As String
-            Dim nNome1 As String
+            Dim nNomeSemExtensao As String
 
             ' A missing folder is not an error; the method returns True without doing anything.
             If diCaminho.Exists() Then
@@ -76,10 +76,10 @@ Partial Public Class Frm_Ajusta_BD
                     nNome = aFile.Name
                     ' The last four characters, the ".txt" extension, are dropped. For example,
                     ' "LJ01.txt" is zipped into "LJ01.zip" in the same folder.
-                    nNome1 = Mid(nNome, 1, Len(nNome) - 4)
+                    nNomeSemExtensao = Mid(nNome, 1, Len(nNome) - 4)
                     ' The first failed zip stops the loop, and the remaining .txt files stay in
                     ' place.
-                    If Not ZipaArquivo(axZip, caminho, nNome1 + ".zip", caminho, aFile.Name, zipConfig) Then
+                    If Not ZipaArquivo(axZip, caminho, nNomeSemExtensao + ".zip", caminho, aFile.Name, zipConfig) Then
                         fileZipCaixa = False
                         Exit Function
                     End If
@@ -346,7 +346,7 @@ Partial Public Class Frm_Ajusta_BD
         End Try
     End Function
 
-    Public Function impressoraFoto(ByVal Conexao As String, ByVal CaminhoImagem As String, ByVal CodigoImpressora As String) As Boolean
+    Public Function impressoraFoto(ByVal Conexao As String, ByVal CaminhoImagem As String, ByVal ModeloImpressora As String) As Boolean
         impressoraFoto = False
 
         Try
@@ -361,7 +361,7 @@ Partial Public Class Frm_Ajusta_BD
 
             nArquivo.Read(ImageData, 0, nArquivo.Length)
 
-            cmm.Parameters.Add("@Modelo", SqlDbType.VarChar, 255).Value = CodigoImpressora
+            cmm.Parameters.Add("@Modelo", SqlDbType.VarChar, 255).Value = ModeloImpressora
             cmm.Parameters.Add("@Foto", SqlDbType.Binary, nArquivo.Length).Value = ImageData
             lector.Close()
 

@@ -219,20 +219,20 @@ Partial Public Class Frm_Ajusta_BD
 
             ajustaCampoSerieECF(lcConexao)
 
-            Dim _ccpp As String
+            Dim _cartaoPrePago As String
             ' When no value is read, generated cards default to not prepaid.
             If ComCls.CampoOptional(lcConexao, "SELECT [Cartão Pré Pago] FROM [Configurações Cartão]", False, True, "Cartão Pré Pago") = False Then
-                _ccpp = 0
+                _cartaoPrePago = 0
             Else
                 ' Retorno1 holds the value as text, so a true bit column reads as "True".
                 If ComCls.Retorno1 = "True" Then
-                    _ccpp = 1
+                    _cartaoPrePago = 1
                 Else
-                    _ccpp = 0
+                    _cartaoPrePago = 0
                 End If
             End If
             'Preenche campo Pré Pago em cartões gerados
-            executeQuery("UPDATE [Cartoes Gerados] SET [Pre Pago] = " & _ccpp & " WHERE [Pre Pago] IS NULL")
+            executeQuery("UPDATE [Cartoes Gerados] SET [Pre Pago] = " & _cartaoPrePago & " WHERE [Pre Pago] IS NULL")
 
             ' Local database only, because the value comes from this machine's config file.
             If sRemoto = False Then

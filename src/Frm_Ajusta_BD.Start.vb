@@ -50,7 +50,7 @@ Partial Public Class Frm_Ajusta_BD
     End Sub
     Private Sub start()
         Try
-            Dim BDOriginal As Boolean = False
+            Dim BDDedicado As Boolean = False
 
 
             inicioConexao(lcConexao, False)
@@ -152,14 +152,14 @@ Partial Public Class Frm_Ajusta_BD
                     frmEvent()
                 End If
                 'Corrige Campos
-                If Not (fieldsCorrige(BDOriginal)) Then
+                If Not (fieldsCorrige(BDDedicado)) Then
                     baseDetach("SELLERIONET ORIGINAL")
                     End
                 Else
                     pbStatus.Position = 0
                     gbxStatus.Text = "Atribuindo valor aos campos ..."
                     frmEvent()
-                    DefaultCampos(BDOriginal, bancoConfig)
+                    DefaultCampos(BDDedicado, bancoConfig)
                     pbStatus.Position = 100
                     frmEvent()
 
@@ -185,7 +185,7 @@ Partial Public Class Frm_Ajusta_BD
                 End If
 
                 'dados de servidor dedicado
-                If ComCls.ReadConfig("Rede", "Dedicado", "0", ComCls.arqConfig) = "0" Or LCase(sourceConfig) = LCase(sourceConfigS) Or BDOriginal = True Then
+                If ComCls.ReadConfig("Rede", "Dedicado", "0", ComCls.arqConfig) = "0" Or LCase(sourceConfig) = LCase(sourceConfigS) Or BDDedicado = True Then
                     baseDetach("SELLERIONET ORIGINAL")
                     Exit Do
                 Else
@@ -202,9 +202,9 @@ Partial Public Class Frm_Ajusta_BD
                     ' bancoConfig, so it must be switched together with lcConexao or the inserts
                     ' would hit the main database.
                     bancoConfig = baseConfigS
-                    ' Setting BDOriginal also changes the next pass: fieldsCorrige and
+                    ' Setting BDDedicado also changes the next pass: fieldsCorrige and
                     ' DefaultCampos receive True for the dedicated database.
-                    BDOriginal = True
+                    BDDedicado = True
                 End If
 
 

@@ -204,7 +204,7 @@ Module Modulo
         Try
 
             ' Release port
-            Dim OPath As Object
+            Dim openPorts As Object
             ' Uses the Windows Firewall COM objects to add the port to the current profile's
             ' globally open ports.
             Dim fw As Object = CreateObject("HNetCfg.FwMgr")
@@ -214,8 +214,8 @@ Module Modulo
             port.Port = Porta
             port.Name = NomePorta
             port.Enabled = True
-            OPath = profile.GloballyOpenPorts
-            OPath.Add(port)
+            openPorts = profile.GloballyOpenPorts
+            openPorts.Add(port)
             Return True
         Catch Exp As Exception
             MsgBox(Exp.Message)
@@ -271,12 +271,12 @@ Module Modulo
         Try
             Conexao = New SqlClient.SqlConnection(StringConexao)
             Dim cmd As New SqlClient.SqlCommand("sp_linkedservers", Conexao)
-            Dim x As SqlClient.SqlDataReader
+            Dim dr As SqlClient.SqlDataReader
             Dim scmd As String
             Conexao.Open()
-            x = cmd.ExecuteReader
-            Do While x.Read
-                If LCase(x.Item(0)) = LCase(sName) Then
+            dr = cmd.ExecuteReader
+            Do While dr.Read
+                If LCase(dr.Item(0)) = LCase(sName) Then
                     ' Finally still closes the connection on this early return.
                     Return True
                 End If
