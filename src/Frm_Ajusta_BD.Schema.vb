@@ -3,10 +3,6 @@ Imports System.Data.SqlClient
 Partial Public Class Frm_Ajusta_BD
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
 #Region " Métodos "
 
     Private Function fieldsCompare() As Boolean
@@ -454,14 +450,12 @@ VerificaNovamente:
     Private Function ajustaStoreds() As Boolean
 
         Dim intRow As Integer
-        Dim intCont As Integer
 
         ajustaStoreds = False
 
         Try
 
             intRow = 0
-            intCont = 0
 
             If Not loadStored() Then
                 ajustaStoreds = False
@@ -486,7 +480,6 @@ VerificaNovamente:
                     Dim strTexto As String = textoStored(GridView9.GetRowCellDisplayText(intRow, "name"))
                     executeQuery("if exists (select * from dbo.sysobjects where id = object_id(N'[dbo].[" & GridView9.GetRowCellDisplayText(intRow, "name") & "]') and OBJECTPROPERTY(id, N'IsProcedure') = 1) drop procedure [dbo].[" & GridView9.GetRowCellDisplayText(intRow, "name") & "]", False)
                     If Not executeQuery(strTexto, False) Then Exit Function
-                    intCont += 1
                 End If
             Next
 

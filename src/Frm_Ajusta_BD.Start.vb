@@ -235,10 +235,9 @@ Partial Public Class Frm_Ajusta_BD
         Try
 
             Dim conecta As SqlConnection = New SqlConnection(Conexao)
-            Dim ComandoString As String = Comando
 
             Dim objDataSet As DataSet = New DataSet
-            Dim objSqlDataAdapter As New SqlDataAdapter(ComandoString, conecta)
+            Dim objSqlDataAdapter As New SqlDataAdapter(Comando, conecta)
             ' Fill opens and closes the connection by itself when it is given one that is closed.
             objSqlDataAdapter.Fill(objDataSet, "Teste")
 
